@@ -707,8 +707,8 @@ Public Class RptSK5022_Out
     End Sub
 
     ''' <summary>
-    ''' Called once per detail row. It reads row mintI, formats every money and quantity field as
-    ''' text, and adds to the purchase totals.
+    ''' Called once per detail row. It reads row mintI and formats every money and quantity field
+    ''' as text.
     ''' </summary>
     Private Sub RptMt0713_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         Dim intTableColumn As Integer
@@ -799,14 +799,10 @@ Public Class RptSK5022_Out
         decSsir_UKEI = 0
         decSsir_DKEI = 0
 
-        ' The purchase cost and retail of every fetched row add into both the subgroup and the
-        ' store running totals. The group footers turn these into cost rates and then zero them.
+        ' The purchase cost and retail of the row give its cost rate. The subgroup and store
+        ' running totals are added in Detail_Format, when the row prints.
         decSsir_DKEI = CDec(drXtra.Item("S_DKEI"))
         decSsir_UKEI = CDec(drXtra.Item("S_UKEI"))
-        mdecSsir_Dkei_Sub = mdecSsir_Dkei_Sub + CDec(drXtra.Item("S_DKEI"))
-        mdecSsir_Ukei_Sub = mdecSsir_Ukei_Sub + CDec(drXtra.Item("S_UKEI"))
-        mdecSsir_Dkei_Tenpo = mdecSsir_Dkei_Tenpo + CDec(drXtra.Item("S_DKEI"))
-        mdecSsir_Ukei_Tenpo = mdecSsir_Ukei_Tenpo + CDec(drXtra.Item("S_UKEI"))
 
         Me.Fields("SIIRE_UKEI").Value = Format(CDec(drXtra.Item("S_UKEI")), "##,###,###,##0")
         Me.Fields("SIIRE_KOSU").Value = Format(CDec(drXtra.Item("S_KOSU")), "##,###,###,##0")
@@ -844,7 +840,8 @@ Public Class RptSK5022_Out
     End Sub
 
     ''' <summary>
-    ''' Adds a bookmark for the row and alternates the row shading.
+    ''' Adds the row's purchase figures to the running totals, a bookmark for the row, and
+    ''' alternates the row shading.
     ''' </summary>
     Private Sub Detail_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.Format
 
@@ -861,6 +858,16 @@ Public Class RptSK5022_Out
             Detail.AddBookmark("(店舗：" & lblTENPO.Text & ")" & lblTENPONM.Text & _
                                 "\(ﾒｰｶｰ：" & lblCD.Text & ")" & lblNM.Text)
         End If
+
+        ' The row printed (mintI - 1) adds its purchase cost and retail into the subgroup and store
+        ' running totals here, not in FetchData: the next row is fetched before the footers that
+        ' close a group format, so it must not count yet. The footers turn the totals into cost
+        ' rates and then zero them.
+        Row_M = gdtbMain.Rows(mintI - 1)
+        mdecSsir_Dkei_Sub = mdecSsir_Dkei_Sub + CDec(Row_M.Item("S_DKEI"))
+        mdecSsir_Ukei_Sub = mdecSsir_Ukei_Sub + CDec(Row_M.Item("S_UKEI"))
+        mdecSsir_Dkei_Tenpo = mdecSsir_Dkei_Tenpo + CDec(Row_M.Item("S_DKEI"))
+        mdecSsir_Ukei_Tenpo = mdecSsir_Ukei_Tenpo + CDec(Row_M.Item("S_UKEI"))
 
         ' Even counts are shaded and odd counts are left plain.
         If i Mod 2 = 0 Then

@@ -23,13 +23,52 @@ Public Class clsBumon
     Public mudtBUMON(0) As BUMON
 
     Public Sub sub部門_Clear_All()
+        mudtBUMON(0).mintKAISYA = 0
+        mudtBUMON(0).mintCD = 0
+        mudtBUMON(0).mintGRUP = 0
+        mudtBUMON(0).mstrNM = ""
     End Sub
 
+    ''' <summary>Reads the 部門 of mudtBUMON(0)'s company and code; True when found.</summary>
     Public Function fnc部門_get() As Boolean
-        Return False
+        Using cmd As New OracleCommand("SELECT NM, BUNRI FROM BUMON WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", mudtBUMON(0).mintKAISYA)
+            cmd.Parameters.AddWithValue(":CD", mudtBUMON(0).mintCD)
+            Using rdr As OracleDataReader = cmd.ExecuteReader()
+                If rdr.Read() = False Then
+                    Return False
+                End If
+                mudtBUMON(0).mintGRUP = CInt(rdr("BUNRI"))
+                mudtBUMON(0).mstrNM = rdr("NM").ToString
+            End Using
+        End Using
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Fills dtb with TENPO, BUMON, BUNRI, NAME: every store (A, strWhere_D1) x 部門 (B, strWhere_D2)
+    ''' of mintKaisya when blnTenpo, and when blnTotal one row per 部門 with TENPO 99999.
+    ''' </summary>
     Public Sub FncBUMON_DT_Get_Print(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnTotal As Boolean, ByVal strWhere_D1 As String, ByVal strWhere_D2 As String)
+        Dim strSQL As String = ""
+
+        If blnTenpo = True Then
+            strSQL = "SELECT A.CD AS TENPO, B.CD AS BUMON, B.BUNRI AS BUNRI, B.NM AS NAME FROM TENPO A, BUMON B" & _
+                " WHERE A.KAISYA = :KAISYA AND B.KAISYA = :KAISYA " & strWhere_D1 & " " & strWhere_D2
+        End If
+        If blnTotal = True Then
+            If strSQL <> "" Then strSQL = strSQL & " UNION ALL "
+            strSQL = strSQL & "SELECT 99999 AS TENPO, B.CD AS BUMON, B.BUNRI AS BUNRI, B.NM AS NAME FROM BUMON B" & _
+                " WHERE B.KAISYA = :KAISYA " & strWhere_D2
+        End If
+        If strSQL = "" Then
+            Return
+        End If
+
+        Using cmd As New OracleCommand(strSQL & " ORDER BY TENPO, BUMON", mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", mintKaisya)
+            Call New OracleDataAdapter(cmd).Fill(dtb)
+        End Using
     End Sub
 End Class
 
@@ -47,13 +86,50 @@ Public Class clsMaker
     Public mudtMAKER(0) As MAKER
 
     Public Sub subメーカ_Clear_All()
+        mudtMAKER(0).mintKAISYA = 0
+        mudtMAKER(0).mintCD = 0
+        mudtMAKER(0).mstrNM = ""
     End Sub
 
+    ''' <summary>Reads the maker of mudtMAKER(0)'s company and code; True when found.</summary>
     Public Function fncメーカ_get() As Boolean
-        Return False
+        Using cmd As New OracleCommand("SELECT NM FROM MAKER WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", mudtMAKER(0).mintKAISYA)
+            cmd.Parameters.AddWithValue(":CD", mudtMAKER(0).mintCD)
+            Using rdr As OracleDataReader = cmd.ExecuteReader()
+                If rdr.Read() = False Then
+                    Return False
+                End If
+                mudtMAKER(0).mstrNM = rdr("NM").ToString
+            End Using
+        End Using
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Fills dtb with TENPO, MAKER, NAME: every store (A, strWhere_D1) x maker (B, strWhere_D2)
+    ''' of mintKaisya when blnTenpo, and when blnTotal one row per maker with TENPO 99999.
+    ''' </summary>
     Public Sub FncMAKER_DT_Get_Print(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnTotal As Boolean, ByVal strWhere_D1 As String, ByVal strWhere_D2 As String)
+        Dim strSQL As String = ""
+
+        If blnTenpo = True Then
+            strSQL = "SELECT A.CD AS TENPO, B.CD AS MAKER, B.NM AS NAME FROM TENPO A, MAKER B" & _
+                " WHERE A.KAISYA = :KAISYA AND B.KAISYA = :KAISYA " & strWhere_D1 & " " & strWhere_D2
+        End If
+        If blnTotal = True Then
+            If strSQL <> "" Then strSQL = strSQL & " UNION ALL "
+            strSQL = strSQL & "SELECT 99999 AS TENPO, B.CD AS MAKER, B.NM AS NAME FROM MAKER B" & _
+                " WHERE B.KAISYA = :KAISYA " & strWhere_D2
+        End If
+        If strSQL = "" Then
+            Return
+        End If
+
+        Using cmd As New OracleCommand(strSQL & " ORDER BY TENPO, MAKER", mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", mintKaisya)
+            Call New OracleDataAdapter(cmd).Fill(dtb)
+        End Using
     End Sub
 End Class
 
@@ -70,9 +146,23 @@ Public Class clsSystm
     Public mudtSYSTM(0) As SYSTM
 
     Public Sub subシステム_Clear_All()
+        mudtSYSTM(0).mintKAISYA = 0
+        mudtSYSTM(0).mintHAJIME = 0
+        mudtSYSTM(0).mintSIME = 0
     End Sub
 
+    ''' <summary>Reads 期首 month and 締日 of mudtSYSTM(0)'s company; True when found.</summary>
     Public Function fncシステム_get() As Boolean
-        Return False
+        Using cmd As New OracleCommand("SELECT HAJIME, SIME FROM SYSTM WHERE KAISYA = :KAISYA", mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", mudtSYSTM(0).mintKAISYA)
+            Using rdr As OracleDataReader = cmd.ExecuteReader()
+                If rdr.Read() = False Then
+                    Return False
+                End If
+                mudtSYSTM(0).mintHAJIME = CInt(rdr("HAJIME"))
+                mudtSYSTM(0).mintSIME = CInt(rdr("SIME"))
+            End Using
+        End Using
+        Return True
     End Function
 End Class

@@ -125,7 +125,7 @@ Namespace System.Data.OracleClient
 
         Default Public ReadOnly Property Item(ByVal name As String) As Object
             Get
-                Return mrdr.Item(name.ToLowerInvariant())
+                Return mrdr.Item(name)
             End Get
         End Property
 
