@@ -9,6 +9,7 @@ Public Module TestMain
     <STAThread()> _
     Public Function Main(ByVal args() As String) As Integer
         Dim intPass, intFail As Integer
+        Dim bytSettings = File.ReadAllBytes(SETTINGS)
         For Each typ In GetType(TestMain).Assembly.GetTypes().OrderBy(Function(t) t.Name)
             For Each mth In typ.GetMethods(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.DeclaredOnly)
                 If Not mth.Name.StartsWith("Test") Then Continue For
@@ -23,6 +24,7 @@ Public Module TestMain
                 End Try
             Next
         Next
+        File.WriteAllBytes(SETTINGS, bytSettings)
         Console.WriteLine(intPass & " passed, " & intFail & " failed")
         Return If(intFail = 0, 0, 1)
     End Function

@@ -47,6 +47,27 @@ Public Class StartTests
         Same("/tmp/last", SettingValue("XmlCSV_WRITE_PATHLast"), "last CSV folder written back")
     End Sub
 
+    Public Sub TestEntryCheckSetsAndClearsError()
+        ResetProgram()
+        RunProgram(Sub(dlg)
+                       dlg.txt日付From.Focus()
+                       dlg.txt日付From.Text = "20261340"
+                       dlg.rbn1_1.Focus()
+                       Check(dlg.mblnERR_On, "a wrong date sets the error")
+                       gobjCommDB.FncGET_MSG(11, 11)
+                       Same(gobjCommDB.mstrMsg_1, dlg.CntFP.mcntFPstrMsg, "message 11")
+                       PressKey(dlg, Keys.F8)
+                       gobjCommDB.FncGET_MSG(17, 17)
+                       Same(gobjCommDB.mstrMsg_1, dlg.CntFP.mcntFPstrMsg, "the run refused with message 17")
+                       dlg.txt日付From.Focus()
+                       dlg.txt日付From.Text = "20261210"
+                       dlg.rbn1_1.Focus()
+                       Check(Not dlg.mblnERR_On, "a right date clears the error")
+                       Same("2026/12/10", dlg.txt日付From.Text, "the date shown as yyyy/MM/dd")
+                       PressKey(dlg, Keys.F1)
+                   End Sub)
+    End Sub
+
     Public Sub TestMissingSettingsFileAndUnknownMessage()
         Dim obj As New clsCommDB
         obj.mstrPATH = Path.Combine(Path.GetTempPath(), "sk5022-none")
