@@ -127,6 +127,36 @@ Public Module Harness
         End If
     End Sub
 
+    ''' <summary>
+    ''' Runs the program at 2026/12/10: every 選択… button is visited as a user tabbing through does
+    ''' (the host loads its list then), then steps run and F1 ends it.
+    ''' </summary>
+    Public Sub RunAt1210(ByVal steps As Action(Of Frmプリント範囲))
+        RunProgram(Sub(dlg)
+                       dlg.txt日付From.Text = "2026/12/10"
+                       For Each btn In Flat(dlg).Where(Function(c) c.Text = "選択…")
+                           GetType(Control).GetMethod("OnEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(btn, New Object() {EventArgs.Empty})
+                       Next
+                       steps(dlg)
+                       PressKey(dlg, Keys.F1)
+                   End Sub)
+    End Sub
+
+    Public Function Flat(ByVal ctl As Control) As IEnumerable(Of Control)
+        Return ctl.Controls.Cast(Of Control)().SelectMany(Function(c) Flat(c).Concat({c}))
+    End Function
+
+    ''' <summary>The text of message intNo.</summary>
+    Public Function Msg(ByVal intNo As Integer) As String
+        Using cnn As New OracleConnection(CONNECT)
+            cnn.Open()
+            Using cmd As New OracleCommand("SELECT MSG_1 FROM MSG WHERE MSG_NO = :MSG_NO", cnn)
+                cmd.Parameters.AddWithValue(":MSG_NO", intNo)
+                Return CStr(cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
     ''' <summary>Presses a key on a form as the keyboard does (KeyPreview, KeyDown).</summary>
     Public Sub PressKey(ByVal frm As Form, ByVal key As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {New KeyEventArgs(key)})
