@@ -1,4 +1,3 @@
-
 ''' <summary>F8 ＣＳＶ and the aggregation, seeding and selection lists behind it.</summary>
 Public Class CsvTests
     Private ReadOnly CSV As String = Path.Combine(Path.GetTempPath(), "t3-sk5022.csv")

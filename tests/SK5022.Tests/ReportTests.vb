@@ -1,4 +1,3 @@
-
 ''' <summary>F5 表示, F6 即印字 and F7 ＰＤＦ: the report on the sample data at 2026/12/10.</summary>
 Public Class ReportTests
 
