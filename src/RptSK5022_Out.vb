@@ -161,7 +161,7 @@ Public Class RptSK5022_Out
                             drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
                             dtbTitle.Rows.Add(drXtra)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 10 Then
+                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
                             intJ = intJ + 1
                             drXtra = dtbTitle.NewRow
                             drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
@@ -643,9 +643,9 @@ Public Class RptSK5022_Out
         End If
 
         If gintRbnFlag1 = 1 Then
-            ' The subtotal footer is switched on in department mode.
+            ' The subtotal footer is switched on in department mode and off in maker mode.
             GrpFSUB.Visible = True
-        ElseIf gintRbnFlag1 = 1 Then
+        ElseIf gintRbnFlag2 = 1 Then
             GrpFSUB.Visible = False
         End If
         ' The store footer always prints.

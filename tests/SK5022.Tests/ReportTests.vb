@@ -18,7 +18,7 @@ Public Class ReportTests
     ''' F5, then the preview window's document as pages of rows: the texts at one height, left to
     ''' right, trimmed and joined by "|". The preview is closed; fails when it never showed.
     ''' </summary>
-    Private Shared Function Preview(Optional ByVal blnNoCost As Boolean = False) As List(Of String())
+    Private Shared Function Preview(Optional ByVal blnNoCost As Boolean = False, Optional ByVal blnBrand As Boolean = False) As List(Of String())
         Dim doc As DataDynamics.ActiveReports.SectionDocument = Nothing
         Start(Sub(dlg)
                   OnWindow = Function(frm)
@@ -28,6 +28,7 @@ Public Class ReportTests
                                  frm.Close()
                                  Return True
                              End Function
+                  dlg.rbn1_2.Checked = blnBrand
                   PressKey(dlg, Keys.F5)
               End Sub, blnNoCost)
         Check(doc IsNot Nothing, "the preview window showing the report")
@@ -136,6 +137,14 @@ Public Class ReportTests
         Check(Row(pages, 0, "101", 2).StartsWith("102|"), "one money row only")
         Same("売価|26,000|26,500|500|19,000|34,000", Row(pages, 0, "分類小計|1", 1), "分類小計 in retail")
         Same("売価|38,000|34,500|500|27,000|46,000", Row(pages, 0, "店舗合計", 1), "store total in retail")
+    End Sub
+
+    Public Sub TestBrandLayoutHasMakerLinesAndNoSubtotal()
+        Dim pages = Preview(blnBrand:=True)
+        Check(Not pages.Any(Function(p) p.Any(Function(r) r.Contains("分類小計"))), "no 分類小計 for makers")
+        Same("ﾌﾞﾗﾝﾄﾞ|ﾌﾞﾗﾝﾄﾞ名称|前回棚卸在庫|仕入|移動・振替|原価率|売上|帳簿在庫", pages(0)(9), "maker headings")
+        Same("10|山川アパレル|数量|30|22|2|19|35", Row(pages, 0, "10", 0), "a maker line")
+        Same("店舗合計|数量|40|32|1|27|46", Row(pages, 0, "店舗合計", 0), "store total")
     End Sub
 
     Public Sub TestSearchConditionLines()
