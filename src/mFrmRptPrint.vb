@@ -35,9 +35,10 @@ Public Class mFrmRptPrint
     End Sub
 
     ''' <summary>
-    ''' Print and PDF close the form once it is up (closing it in Load breaks ShowDialog under Mono).
+    ''' Print and PDF end the dialog once it is up, through its DialogResult: under Mono, Close is
+    ''' ignored here after a file dialog, and closing it in Load breaks ShowDialog.
     ''' </summary>
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        If gintPrintType <> 1 Then Me.Close()
+        If gintPrintType <> 1 Then Me.DialogResult = DialogResult.OK
     End Sub
 End Class
