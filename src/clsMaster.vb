@@ -6,6 +6,34 @@ Imports System.Data.OracleClient
 Public Class clsMaster
     Public mcnnMate As OracleConnection
     Public mobjcommDB As clsCommDB
+
+    ''' <summary>
+    ''' Fills dtb with TENPO and strCols of strTable: every store (A, strWhere_D1) x B (strWhere_D2)
+    ''' of intKaisya when blnTenpo, and when blnTotal one row per B with TENPO 99999; ordered by
+    ''' TENPO and strKey.
+    ''' </summary>
+    Protected Sub subDT_Get_Print(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnTotal As Boolean, ByVal strWhere_D1 As String, ByVal strWhere_D2 As String, _
+                                  ByVal intKaisya As Integer, ByVal strTable As String, ByVal strCols As String, ByVal strKey As String)
+        Dim strSQL As String = ""
+
+        If blnTenpo = True Then
+            strSQL = "SELECT A.CD AS TENPO, " & strCols & " FROM TENPO A, " & strTable & " B" & _
+                " WHERE A.KAISYA = :KAISYA AND B.KAISYA = :KAISYA " & strWhere_D1 & " " & strWhere_D2
+        End If
+        If blnTotal = True Then
+            If strSQL <> "" Then strSQL = strSQL & " UNION ALL "
+            strSQL = strSQL & "SELECT 99999 AS TENPO, " & strCols & " FROM " & strTable & " B" & _
+                " WHERE B.KAISYA = :KAISYA " & strWhere_D2
+        End If
+        If strSQL = "" Then
+            Return
+        End If
+
+        Using cmd As New OracleCommand(strSQL & " ORDER BY TENPO, " & strKey, mcnnMate)
+            cmd.Parameters.AddWithValue(":KAISYA", intKaisya)
+            Call New OracleDataAdapter(cmd).Fill(dtb)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>部門 master (GRUP is its 分類).</summary>
@@ -50,25 +78,7 @@ Public Class clsBumon
     ''' of mintKaisya when blnTenpo, and when blnTotal one row per 部門 with TENPO 99999.
     ''' </summary>
     Public Sub FncBUMON_DT_Get_Print(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnTotal As Boolean, ByVal strWhere_D1 As String, ByVal strWhere_D2 As String)
-        Dim strSQL As String = ""
-
-        If blnTenpo = True Then
-            strSQL = "SELECT A.CD AS TENPO, B.CD AS BUMON, B.BUNRI AS BUNRI, B.NM AS NAME FROM TENPO A, BUMON B" & _
-                " WHERE A.KAISYA = :KAISYA AND B.KAISYA = :KAISYA " & strWhere_D1 & " " & strWhere_D2
-        End If
-        If blnTotal = True Then
-            If strSQL <> "" Then strSQL = strSQL & " UNION ALL "
-            strSQL = strSQL & "SELECT 99999 AS TENPO, B.CD AS BUMON, B.BUNRI AS BUNRI, B.NM AS NAME FROM BUMON B" & _
-                " WHERE B.KAISYA = :KAISYA " & strWhere_D2
-        End If
-        If strSQL = "" Then
-            Return
-        End If
-
-        Using cmd As New OracleCommand(strSQL & " ORDER BY TENPO, BUMON", mcnnMate)
-            cmd.Parameters.AddWithValue(":KAISYA", mintKaisya)
-            Call New OracleDataAdapter(cmd).Fill(dtb)
-        End Using
+        subDT_Get_Print(dtb, blnTenpo, blnTotal, strWhere_D1, strWhere_D2, mintKaisya, "BUMON", "B.CD AS BUMON, B.BUNRI AS BUNRI, B.NM AS NAME", "BUMON")
     End Sub
 End Class
 
@@ -111,25 +121,7 @@ Public Class clsMaker
     ''' of mintKaisya when blnTenpo, and when blnTotal one row per maker with TENPO 99999.
     ''' </summary>
     Public Sub FncMAKER_DT_Get_Print(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnTotal As Boolean, ByVal strWhere_D1 As String, ByVal strWhere_D2 As String)
-        Dim strSQL As String = ""
-
-        If blnTenpo = True Then
-            strSQL = "SELECT A.CD AS TENPO, B.CD AS MAKER, B.NM AS NAME FROM TENPO A, MAKER B" & _
-                " WHERE A.KAISYA = :KAISYA AND B.KAISYA = :KAISYA " & strWhere_D1 & " " & strWhere_D2
-        End If
-        If blnTotal = True Then
-            If strSQL <> "" Then strSQL = strSQL & " UNION ALL "
-            strSQL = strSQL & "SELECT 99999 AS TENPO, B.CD AS MAKER, B.NM AS NAME FROM MAKER B" & _
-                " WHERE B.KAISYA = :KAISYA " & strWhere_D2
-        End If
-        If strSQL = "" Then
-            Return
-        End If
-
-        Using cmd As New OracleCommand(strSQL & " ORDER BY TENPO, MAKER", mcnnMate)
-            cmd.Parameters.AddWithValue(":KAISYA", mintKaisya)
-            Call New OracleDataAdapter(cmd).Fill(dtb)
-        End Using
+        subDT_Get_Print(dtb, blnTenpo, blnTotal, strWhere_D1, strWhere_D2, mintKaisya, "MAKER", "B.CD AS MAKER, B.NM AS NAME", "MAKER")
     End Sub
 End Class
 
