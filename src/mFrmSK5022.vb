@@ -1615,6 +1615,7 @@ Public Class mFrmSK5022
                             gintPrintType = 1
                             'プレビューを表示する
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
                             FrmRptPrint = Nothing
                         End If
                     End If
@@ -1642,6 +1643,7 @@ Public Class mFrmSK5022
                             gintPrintType = 2
                             '印刷する
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
                             FrmRptPrint = Nothing
 
                             With gobjCommDB
@@ -1681,6 +1683,7 @@ Public Class mFrmSK5022
                             If intRtn = 0 Then
                                 gintPrintType = 3
                                 FrmRptPrint.ShowDialog()
+                                FrmRptPrint.Dispose()
                                 FrmRptPrint = Nothing
                             End If
                         Else
@@ -2488,7 +2491,7 @@ Public Class mFrmSK5022
         With gFrmプリント範囲
 
             '2005.09.06 使用可能店舗スクリプトの修正
-            If gudt項目Data(1).mintFlag = 1 Then
+            If gudt項目Data(1).mintFlag = 1 Or (gudt項目Data(1).mintFlag <> 0 And gintIni処理店舗 <> 99999) Then
                 ' With all-store processing (99999), the range runs from From to To. Otherwise it
                 ' collapses to the From store alone.
                 If gintIni処理店舗 = 99999 Then
@@ -2609,7 +2612,7 @@ Public Class mFrmSK5022
         With gFrmプリント範囲
 
             '2005.09.06 使用可能店舗スクリプトの修正
-            If gudt項目Data(1).mintFlag = 1 Then
+            If gudt項目Data(1).mintFlag = 1 Or (gudt項目Data(1).mintFlag <> 0 And gintIni処理店舗 <> 99999) Then
                 If gintIni処理店舗 = 99999 Then
                     strWhere_D1 = " AND A.CD BETWEEN  " & CStr(CInt(.txt店舗From.Text)) & _
                      " AND " & CStr(CInt(.txt店舗To.Text))
