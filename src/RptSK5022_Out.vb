@@ -143,316 +143,316 @@ Public Class RptSK5022_Out
     ''' </summary>
     Private Sub Sub検索条件格納(ByRef dtbTitle As DataTable, ByRef intJ As Integer)
 
-        Dim drXtra As DataRow
+        Dim drTitle As DataRow
 
-        For intXtra As Integer = 1 To 20
+        For intItem As Integer = 1 To 20
             With gFrmプリント範囲
-                Select Case intXtra
+                Select Case intItem
 
                     Case 1
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
                             ' Asterisks are removed from the item name before it is printed.
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt店舗From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt店舗To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt店舗From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt店舗To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
+                        If .gudt項目Data(intItem).mintFlag = 10 Or .gudt項目Data(intItem).mintFlag = 11 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = "自由選択"
-                            drXtra.Item("TO") = ""
-                            drXtra.Item("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = "自由選択"
+                            drTitle.Item("TO") = ""
+                            drTitle.Item("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 2
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt年月From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt年月To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt年月From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt年月To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 3
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt日付From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt日付To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt日付From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt日付To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
 
                     Case 4
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt大分類From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt大分類To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt大分類From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt大分類To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 5
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt分類From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt分類To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt分類From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt分類To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 6
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt部門From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt部門To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt部門From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt部門To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
+                        If .gudt項目Data(intItem).mintFlag = 10 Or .gudt項目Data(intItem).mintFlag = 11 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = "自由選択"
-                            drXtra.Item("TO") = ""
-                            drXtra.Item("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = "自由選択"
+                            drTitle.Item("TO") = ""
+                            drTitle.Item("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 7
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt仕入先From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt仕入先To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt仕入先From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt仕入先To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
+                        If .gudt項目Data(intItem).mintFlag = 10 Or .gudt項目Data(intItem).mintFlag = 11 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = "自由選択"
-                            drXtra.Item("TO") = ""
-                            drXtra.Item("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = "自由選択"
+                            drTitle.Item("TO") = ""
+                            drTitle.Item("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 8
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtメーカーTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtメーカーTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
+                        If .gudt項目Data(intItem).mintFlag = 10 Or .gudt項目Data(intItem).mintFlag = 11 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = "自由選択"
-                            drXtra.Item("TO") = ""
-                            drXtra.Item("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = "自由選択"
+                            drTitle.Item("TO") = ""
+                            drTitle.Item("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 9
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt商品From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt商品To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt商品From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt商品To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 10
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt得意先From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt得意先To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt得意先From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt得意先To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 11
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt担当者From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt担当者To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt担当者From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt担当者To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 12
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtクラスFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtクラスTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtクラスFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtクラスTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 13
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt委託From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt委託To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt委託From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt委託To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 14
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtレポートFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtレポートTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtレポートFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtレポートTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 15
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtレジFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtレジTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtレジFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtレジTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 16
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt品番From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt品番to.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt品番From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt品番to.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 17
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtカラーFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtカラーTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtカラーFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtカラーTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 18
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txtサイズFrom.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txtサイズTo.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txtサイズFrom.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txtサイズTo.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 19
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt季節From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt季節To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt季節From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt季節To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
-                        If .gudt項目Data(intXtra).mintFlag = 10 Or .gudt項目Data(intXtra).mintFlag = 11 Then
+                        If .gudt項目Data(intItem).mintFlag = 10 Or .gudt項目Data(intItem).mintFlag = 11 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = "自由選択"
-                            drXtra.Item("TO") = ""
-                            drXtra.Item("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = "自由選択"
+                            drTitle.Item("TO") = ""
+                            drTitle.Item("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 20
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt年月日From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt年月日To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt年月日From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt年月日To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 21
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt年月日２From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt年月日２To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt年月日２From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt年月日２To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 22
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt年月日３From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt年月日３To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt年月日３From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt年月日３To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
                     Case 23
-                        If .gudt項目Data(intXtra).mintFlag = 1 Then
+                        If .gudt項目Data(intItem).mintFlag = 1 Then
                             intJ = intJ + 1
-                            drXtra = dtbTitle.NewRow
-                            drXtra.Item("POSY") = .gudt項目Data(intXtra).mintPosY
-                            drXtra.Item("NAME") = Replace(.gudt項目Data(intXtra).mstrName, "*", "")
-                            drXtra.Item("FROM") = gFrmプリント範囲.txt年月日４From.Text
-                            drXtra.Item("TO") = gFrmプリント範囲.txt年月日４To.Text
-                            drXtra.Item("TOFLAG") = .gudt項目Data(intXtra).mintToTxtFlag
-                            dtbTitle.Rows.Add(drXtra)
+                            drTitle = dtbTitle.NewRow
+                            drTitle.Item("POSY") = .gudt項目Data(intItem).mintPosY
+                            drTitle.Item("NAME") = Replace(.gudt項目Data(intItem).mstrName, "*", "")
+                            drTitle.Item("FROM") = gFrmプリント範囲.txt年月日４From.Text
+                            drTitle.Item("TO") = gFrmプリント範囲.txt年月日４To.Text
+                            drTitle.Item("TOFLAG") = .gudt項目Data(intItem).mintToTxtFlag
+                            dtbTitle.Rows.Add(drTitle)
                         End If
 
 
@@ -466,117 +466,117 @@ Public Class RptSK5022_Out
 
     Private Sub Sub検索条件設定(ByVal dtbTitle As DataTable, ByVal intmax As Integer)
 
-        Dim drXtra As DataRow
+        Dim drTitle As DataRow
 
         ' Row k goes to label set k+1. Rows beyond index 9 have no label and are not printed. With
         ' no rows the loop does not run.
-        For intXtra As Integer = 0 To intmax
+        For intRow As Integer = 0 To intmax
 
-            drXtra = dtbTitle.Rows(intXtra)
+            drTitle = dtbTitle.Rows(intRow)
 
-            Select Case intXtra
+            Select Case intRow
                 Case 0
                     ' The "from" and "to" labels appear only when TOFLAG is 1. Otherwise only the
                     ' From value shows.
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl1Kara.Visible = True
                         lbl1To.Visible = True
-                        Me.lbl1To.Text = drXtra.Item("TO")
+                        Me.lbl1To.Text = drTitle.Item("TO")
                     End If
                     lbl1.Visible = True
                     lbl1From.Visible = True
-                    Me.lbl1.Text = drXtra.Item("NAME")
-                    Me.lbl1From.Text = drXtra.Item("FROM")
+                    Me.lbl1.Text = drTitle.Item("NAME")
+                    Me.lbl1From.Text = drTitle.Item("FROM")
                 Case 1
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl2Kara.Visible = True
                         lbl2To.Visible = True
-                        Me.lbl2To.Text = drXtra.Item("TO")
+                        Me.lbl2To.Text = drTitle.Item("TO")
                     End If
                     lbl2.Visible = True
                     lbl2From.Visible = True
-                    Me.lbl2.Text = drXtra.Item("NAME")
-                    Me.lbl2From.Text = drXtra.Item("FROM")
+                    Me.lbl2.Text = drTitle.Item("NAME")
+                    Me.lbl2From.Text = drTitle.Item("FROM")
                 Case 2
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl3Kara.Visible = True
                         lbl3To.Visible = True
-                        Me.lbl3To.Text = drXtra.Item("TO")
+                        Me.lbl3To.Text = drTitle.Item("TO")
                     End If
                     lbl3.Visible = True
                     lbl3From.Visible = True
-                    Me.lbl3.Text = drXtra.Item("NAME")
-                    Me.lbl3From.Text = drXtra.Item("FROM")
+                    Me.lbl3.Text = drTitle.Item("NAME")
+                    Me.lbl3From.Text = drTitle.Item("FROM")
                 Case 3
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl4Kara.Visible = True
                         lbl4To.Visible = True
-                        Me.lbl4To.Text = drXtra.Item("TO")
+                        Me.lbl4To.Text = drTitle.Item("TO")
                     End If
                     lbl4.Visible = True
                     lbl4From.Visible = True
-                    Me.lbl4.Text = drXtra.Item("NAME")
-                    Me.lbl4From.Text = drXtra.Item("FROM")
+                    Me.lbl4.Text = drTitle.Item("NAME")
+                    Me.lbl4From.Text = drTitle.Item("FROM")
                 Case 4
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl5Kara.Visible = True
                         lbl5To.Visible = True
-                        Me.lbl5To.Text = drXtra.Item("TO")
+                        Me.lbl5To.Text = drTitle.Item("TO")
                     End If
                     lbl5.Visible = True
                     lbl5From.Visible = True
-                    Me.lbl5.Text = drXtra.Item("NAME")
-                    Me.lbl5From.Text = drXtra.Item("FROM")
+                    Me.lbl5.Text = drTitle.Item("NAME")
+                    Me.lbl5From.Text = drTitle.Item("FROM")
                 Case 5
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl6Kara.Visible = True
                         lbl6To.Visible = True
-                        Me.lbl6To.Text = drXtra.Item("TO")
+                        Me.lbl6To.Text = drTitle.Item("TO")
                     End If
                     lbl6.Visible = True
                     lbl6From.Visible = True
-                    Me.lbl6.Text = drXtra.Item("NAME")
-                    Me.lbl6From.Text = drXtra.Item("FROM")
+                    Me.lbl6.Text = drTitle.Item("NAME")
+                    Me.lbl6From.Text = drTitle.Item("FROM")
                 Case 6
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl7Kara.Visible = True
                         lbl7To.Visible = True
-                        Me.lbl7To.Text = drXtra.Item("TO")
+                        Me.lbl7To.Text = drTitle.Item("TO")
                     End If
                     lbl7.Visible = True
                     lbl7From.Visible = True
-                    Me.lbl7.Text = drXtra.Item("NAME")
-                    Me.lbl7From.Text = drXtra.Item("FROM")
+                    Me.lbl7.Text = drTitle.Item("NAME")
+                    Me.lbl7From.Text = drTitle.Item("FROM")
                 Case 7
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl8Kara.Visible = True
                         lbl8To.Visible = True
-                        Me.lbl8To.Text = drXtra.Item("TO")
+                        Me.lbl8To.Text = drTitle.Item("TO")
                     End If
                     lbl8.Visible = True
                     lbl8From.Visible = True
-                    Me.lbl8.Text = drXtra.Item("NAME")
-                    Me.lbl8From.Text = drXtra.Item("FROM")
+                    Me.lbl8.Text = drTitle.Item("NAME")
+                    Me.lbl8From.Text = drTitle.Item("FROM")
                 Case 8
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl9Kara.Visible = True
                         lbl9To.Visible = True
-                        Me.lbl9To.Text = drXtra.Item("TO")
+                        Me.lbl9To.Text = drTitle.Item("TO")
                     End If
                     lbl9.Visible = True
                     lbl9From.Visible = True
-                    Me.lbl9.Text = drXtra.Item("NAME")
-                    Me.lbl9From.Text = drXtra.Item("FROM")
+                    Me.lbl9.Text = drTitle.Item("NAME")
+                    Me.lbl9From.Text = drTitle.Item("FROM")
                 Case 9
-                    If CInt(drXtra.Item("TOFLAG")) = 1 Then
+                    If CInt(drTitle.Item("TOFLAG")) = 1 Then
                         lbl10Kara.Visible = True
                         lbl10To.Visible = True
-                        Me.lbl10To.Text = drXtra.Item("TO")
+                        Me.lbl10To.Text = drTitle.Item("TO")
                     End If
                     lbl10.Visible = True
                     lbl10From.Visible = True
-                    Me.lbl10.Text = drXtra.Item("NAME")
-                    Me.lbl10From.Text = drXtra.Item("FROM")
+                    Me.lbl10.Text = drTitle.Item("NAME")
+                    Me.lbl10From.Text = drTitle.Item("FROM")
 
             End Select
 
@@ -587,7 +587,7 @@ Public Class RptSK5022_Out
     ''' Runs once before any row is fetched. It sets the header labels, hides the cost columns when
     ''' the cost flag is 0, and adds the fields that FetchData fills.
     ''' </summary>
-    Private Sub RptMt0713_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub RptSK5022_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
         'パラメータ設定
         Call sub検索条件設定処理()
@@ -710,17 +710,12 @@ Public Class RptSK5022_Out
     ''' Called once per detail row. It reads row mintI and formats every money and quantity field
     ''' as text.
     ''' </summary>
-    Private Sub RptMt0713_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-        Dim intTableColumn As Integer
-        Dim drXtra As DataRow
+    Private Sub RptSK5022_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+        Dim drMain As DataRow
         Dim DrY As DataRow
         Dim objKEY(0) As Object
-        Dim objYKEY(0) As Object
-        Dim objTYPE(0) As Object
         Dim decSsir_UKEI As Decimal
         Dim decSsir_DKEI As Decimal
-
-        intTableColumn = gdtbMain.Columns.Count
 
         ' Fetching stops once mintI passes the last row index. With an empty gdtbMain the first
         ' call already returns EOF and no detail prints.
@@ -733,20 +728,20 @@ Public Class RptSK5022_Out
         Me.Fields("TENPONM").Value = ""             '店舗名をクリアしておく
         ' mintI is the index of the next row to print. It is raised only after the row has been
         ' fully set.
-        drXtra = gdtbMain.Rows(mintI)
+        drMain = gdtbMain.Rows(mintI)
 
         'タイトル、日時、店舗セット
         Me.Fields("TITLE").Value = gHeaderTitle
-        Me.Fields("TENPO").Value = drXtra.Item("TENPO")
+        Me.Fields("TENPO").Value = drMain.Item("TENPO")
 
         ' A store code of 99999 marks the all-store total row. It gets no code and no master
         ' lookup.
-        If CInt(drXtra.Item("TENPO")) = 99999 Then
+        If CInt(drMain.Item("TENPO")) = 99999 Then
             Me.Fields("TENPOCD").Value = ""
             Me.Fields("TENPONM").Value = " 全店合計"
         Else
-            Me.Fields("TENPOCD").Value = Format(drXtra.Item("TENPO"), "####0")
-            objKEY(0) = CInt(drXtra("TENPO"))
+            Me.Fields("TENPOCD").Value = Format(drMain.Item("TENPO"), "####0")
+            objKEY(0) = CInt(drMain("TENPO"))
             ' Rows.Find only works if gdtbTenpo has a primary key on the store code. The key is a
             ' single column.
             DrY = gFrmプリント範囲.gdtbTenpo.Rows.Find(objKEY)
@@ -764,50 +759,50 @@ Public Class RptSK5022_Out
         End If
 
         'データセット
-        Me.Fields("CD").Value = Format(CInt(drXtra.Item("CD")), "###0")
-        Me.Fields("SUB_CD").Value = CStr(drXtra.Item("GRUP"))
-        Me.Fields("NM").Value = CStr(drXtra.Item("NAME"))
+        Me.Fields("CD").Value = Format(CInt(drMain.Item("CD")), "###0")
+        Me.Fields("SUB_CD").Value = CStr(drMain.Item("GRUP"))
+        Me.Fields("NM").Value = CStr(drMain.Item("NAME"))
         ' With the flag at 0, the second money row is filled with the retail (UKEI) figures. The
         ' separate UKEI row and the cost rate are hidden in DataInitialize, so only one money row
         ' shows.
         If gintIni下代表示 = 0 Then
             'デフォルト
-            Me.Fields("ZEN_TANA_DKEI").Value = Format(CDec(drXtra.Item("Z_UKEI")), "##,###,###,##0")
-            Me.Fields("SIIRE_DKEI").Value = Format(CDec(drXtra.Item("S_UKEI")), "##,###,###,##0")
-            Me.Fields("IDOFURI_DKEI").Value = Format(CDec(drXtra.Item("I_UKEI")), "##,###,###,##0")
-            Me.Fields("URI_DKEI").Value = Format(CDec(drXtra.Item("U_UKEI")), "##,###,###,##0")
-            Me.Fields("KEISAN_DKEI").Value = Format(CDec(drXtra.Item("TY_UKEI")), "##,###,###,##0")
-            Me.Fields("ZITU_DKEI").Value = Format(CDec(drXtra.Item("TA_UKEI")), "##,###,###,##0")
+            Me.Fields("ZEN_TANA_DKEI").Value = Format(CDec(drMain.Item("Z_UKEI")), "##,###,###,##0")
+            Me.Fields("SIIRE_DKEI").Value = Format(CDec(drMain.Item("S_UKEI")), "##,###,###,##0")
+            Me.Fields("IDOFURI_DKEI").Value = Format(CDec(drMain.Item("I_UKEI")), "##,###,###,##0")
+            Me.Fields("URI_DKEI").Value = Format(CDec(drMain.Item("U_UKEI")), "##,###,###,##0")
+            Me.Fields("KEISAN_DKEI").Value = Format(CDec(drMain.Item("TY_UKEI")), "##,###,###,##0")
+            Me.Fields("ZITU_DKEI").Value = Format(CDec(drMain.Item("TA_UKEI")), "##,###,###,##0")
             ' Shrinkage is counted stock less book stock. For example, counted 950,000 and book
             ' 1,000,000 print as -50,000.
-            Me.Fields("LOSUU_DKEI").Value = Format(CDec(drXtra.Item("TA_UKEI")) - CDec(drXtra.Item("TY_UKEI")), "##,###,###,##0")
+            Me.Fields("LOSUU_DKEI").Value = Format(CDec(drMain.Item("TA_UKEI")) - CDec(drMain.Item("TY_UKEI")), "##,###,###,##0")
         Else
-            Me.Fields("ZEN_TANA_DKEI").Value = Format(CDec(drXtra.Item("Z_DKEI")), "##,###,###,##0")
-            Me.Fields("SIIRE_DKEI").Value = Format(CDec(drXtra.Item("S_DKEI")), "##,###,###,##0")
-            Me.Fields("IDOFURI_DKEI").Value = Format(CDec(drXtra.Item("I_DKEI")), "##,###,###,##0")
-            Me.Fields("URI_DKEI").Value = Format(CDec(drXtra.Item("U_DKEI")), "##,###,###,##0")
-            Me.Fields("KEISAN_DKEI").Value = Format(CDec(drXtra.Item("TY_DKEI")), "##,###,###,##0")
-            Me.Fields("ZITU_DKEI").Value = Format(CDec(drXtra.Item("TA_DKEI")), "##,###,###,##0")
-            Me.Fields("LOSUU_DKEI").Value = Format(CDec(drXtra.Item("TA_DKEI")) - CDec(drXtra.Item("TY_DKEI")), "##,###,###,##0")
+            Me.Fields("ZEN_TANA_DKEI").Value = Format(CDec(drMain.Item("Z_DKEI")), "##,###,###,##0")
+            Me.Fields("SIIRE_DKEI").Value = Format(CDec(drMain.Item("S_DKEI")), "##,###,###,##0")
+            Me.Fields("IDOFURI_DKEI").Value = Format(CDec(drMain.Item("I_DKEI")), "##,###,###,##0")
+            Me.Fields("URI_DKEI").Value = Format(CDec(drMain.Item("U_DKEI")), "##,###,###,##0")
+            Me.Fields("KEISAN_DKEI").Value = Format(CDec(drMain.Item("TY_DKEI")), "##,###,###,##0")
+            Me.Fields("ZITU_DKEI").Value = Format(CDec(drMain.Item("TA_DKEI")), "##,###,###,##0")
+            Me.Fields("LOSUU_DKEI").Value = Format(CDec(drMain.Item("TA_DKEI")) - CDec(drMain.Item("TY_DKEI")), "##,###,###,##0")
         End If
 
         ' The UKEI row and the quantities are always filled. Only the second money row changes
         ' with the cost flag.
-        Me.Fields("ZEN_TANA_UKEI").Value = Format(CDec(drXtra.Item("Z_UKEI")), "##,###,###,##0")
-        Me.Fields("ZEN_TANA_KOSU").Value = Format(CDec(drXtra.Item("Z_KOSU")), "##,###,###,##0")
+        Me.Fields("ZEN_TANA_UKEI").Value = Format(CDec(drMain.Item("Z_UKEI")), "##,###,###,##0")
+        Me.Fields("ZEN_TANA_KOSU").Value = Format(CDec(drMain.Item("Z_KOSU")), "##,###,###,##0")
 
         decSsir_UKEI = 0
         decSsir_DKEI = 0
 
         ' The purchase cost and retail of the row give its cost rate. The subgroup and store
         ' running totals are added in Detail_Format, when the row prints.
-        decSsir_DKEI = CDec(drXtra.Item("S_DKEI"))
-        decSsir_UKEI = CDec(drXtra.Item("S_UKEI"))
+        decSsir_DKEI = CDec(drMain.Item("S_DKEI"))
+        decSsir_UKEI = CDec(drMain.Item("S_UKEI"))
 
-        Me.Fields("SIIRE_UKEI").Value = Format(CDec(drXtra.Item("S_UKEI")), "##,###,###,##0")
-        Me.Fields("SIIRE_KOSU").Value = Format(CDec(drXtra.Item("S_KOSU")), "##,###,###,##0")
-        Me.Fields("IDOFURI_UKEI").Value = Format(CDec(drXtra.Item("I_UKEI")), "##,###,###,##0")
-        Me.Fields("IDOFURI_KOSU").Value = Format(CDec(drXtra.Item("I_KOSU")), "##,###,###,##0")
+        Me.Fields("SIIRE_UKEI").Value = Format(CDec(drMain.Item("S_UKEI")), "##,###,###,##0")
+        Me.Fields("SIIRE_KOSU").Value = Format(CDec(drMain.Item("S_KOSU")), "##,###,###,##0")
+        Me.Fields("IDOFURI_UKEI").Value = Format(CDec(drMain.Item("I_UKEI")), "##,###,###,##0")
+        Me.Fields("IDOFURI_KOSU").Value = Format(CDec(drMain.Item("I_KOSU")), "##,###,###,##0")
         ' If either the cost or the retail purchase amount is zero, the rate prints as 0.00. This
         ' also keeps a zero retail amount out of the division.
         If decSsir_DKEI = 0 Or decSsir_UKEI = 0 Then
@@ -818,16 +813,16 @@ Public Class RptSK5022_Out
             Me.Fields("COST_RATE").Value = Format(((decSsir_DKEI / decSsir_UKEI)) * 100, "####0.00")
         End If
 
-        Me.Fields("URI_UKEI").Value = Format(CDec(drXtra.Item("U_UKEI")), "##,###,###,##0")
-        Me.Fields("URI_KOSU").Value = Format(CDec(drXtra.Item("U_KOSU")), "##,###,###,##0")
-        Me.Fields("KEISAN_UKEI").Value = Format(CDec(drXtra.Item("TY_UKEI")), "##,###,###,##0")
-        Me.Fields("KEISAN_KOSU").Value = Format(CDec(drXtra.Item("TY_KOSU")), "##,###,###,##0")
-        Me.Fields("ZITU_UKEI").Value = Format(CDec(drXtra.Item("TA_UKEI")), "##,###,###,##0")
-        Me.Fields("ZITU_KOSU").Value = Format(CDec(drXtra.Item("TA_KOSU")), "##,###,###,##0")
+        Me.Fields("URI_UKEI").Value = Format(CDec(drMain.Item("U_UKEI")), "##,###,###,##0")
+        Me.Fields("URI_KOSU").Value = Format(CDec(drMain.Item("U_KOSU")), "##,###,###,##0")
+        Me.Fields("KEISAN_UKEI").Value = Format(CDec(drMain.Item("TY_UKEI")), "##,###,###,##0")
+        Me.Fields("KEISAN_KOSU").Value = Format(CDec(drMain.Item("TY_KOSU")), "##,###,###,##0")
+        Me.Fields("ZITU_UKEI").Value = Format(CDec(drMain.Item("TA_UKEI")), "##,###,###,##0")
+        Me.Fields("ZITU_KOSU").Value = Format(CDec(drMain.Item("TA_KOSU")), "##,###,###,##0")
         ' Shrinkage is counted less book on every line. For example, 120 counted against 125 on
         ' the books prints -5 in the quantity row.
-        Me.Fields("LOSUU_UKEI").Value = Format(CDec(drXtra.Item("TA_UKEI")) - CDec(drXtra.Item("TY_UKEI")), "##,###,###,##0")
-        Me.Fields("LOSUU_KOSU").Value = Format(CDec(drXtra.Item("TA_KOSU")) - CDec(drXtra.Item("TY_KOSU")), "##,###,###,##0")
+        Me.Fields("LOSUU_UKEI").Value = Format(CDec(drMain.Item("TA_UKEI")) - CDec(drMain.Item("TY_UKEI")), "##,###,###,##0")
+        Me.Fields("LOSUU_KOSU").Value = Format(CDec(drMain.Item("TA_KOSU")) - CDec(drMain.Item("TY_KOSU")), "##,###,###,##0")
 
         ' Moving to the next row and updating the progress bar happen only after every field is
         ' set.
