@@ -1175,7 +1175,7 @@ Public Class mFrmSK5022
     Private Function fncCSV_Write_Item() As Boolean
 
 
-        Dim decTen_G_KOSU As Decimal
+        Dim decTen_G_DKEI As Decimal
         Dim decTen_G_UKEI As Decimal
         Dim intI, intCNT As Integer
         Dim arrFindKey(0) As Object
@@ -1251,19 +1251,17 @@ Public Class mFrmSK5022
                 strStringData = strStringData & Format(CDec(rowData.Item("Z_UKEI")), "#0") & ","
                 strStringData = strStringData & Format(CDec(rowData.Item("S_UKEI")), "#0") & ","
                 strStringData = strStringData & Format(CDec(rowData.Item("I_UKEI")), "#0") & ","
-                ' Despite the names, the first value is the purchase cost total (S_DKEI) and the
-                ' second is the purchase retail total (S_UKEI). The CSV headings label DKEI
-                ' columns 原価 and UKEI columns 売価. Their ratio fills the 原価率 column: a cost of
-                ' 6,000 over a retail of 10,000 gives 60.
-                decTen_G_KOSU = rowData.Item("S_DKEI")
+                ' The purchase cost total (S_DKEI) over the purchase retail total (S_UKEI) fills
+                ' the 原価率 column: a cost of 6,000 over a retail of 10,000 gives 60.
+                decTen_G_DKEI = rowData.Item("S_DKEI")
                 decTen_G_UKEI = rowData.Item("S_UKEI")
 
                 ' A zero on either side writes 0 instead of dividing. An item with no purchases,
                 ' or with purchases at zero retail, therefore never raises a divide-by-zero.
-                If decTen_G_KOSU = 0 Or decTen_G_UKEI = 0 Then
+                If decTen_G_DKEI = 0 Or decTen_G_UKEI = 0 Then
                     strStringData = strStringData & CStr(0) & ","
                 Else
-                    strStringData = strStringData & Format(((decTen_G_KOSU / decTen_G_UKEI) * 100), "#0") & ","
+                    strStringData = strStringData & Format(((decTen_G_DKEI / decTen_G_UKEI) * 100), "#0") & ","
                 End If
 
 
@@ -2245,7 +2243,7 @@ Public Class mFrmSK5022
         '***************************************************************************************************
         '2005.09.09　集計モジュール追加により、レベルは２階層増えた
 
-        Dim rowFind As DataView
+        Dim dtvSort As DataView
         Dim dtbWORK As DataTable
         Dim drv As DataRowView
 
@@ -2407,15 +2405,15 @@ Public Class mFrmSK5022
                 If blnFlag Then
 
                     ' DefaultViewの取得.
-                    rowFind = gdtbMain.DefaultView
+                    dtvSort = gdtbMain.DefaultView
                     ' テーブルの複製.
                     dtbWORK = gdtbMain.Clone()
 
 
-                    rowFind.Sort = strdtbOrder
+                    dtvSort.Sort = strdtbOrder
 
 
-                    For Each drv In rowFind
+                    For Each drv In dtvSort
                         '--------------------------------------------------------------------------
                         ' 並べ替えた順に複製テーブルへ取り込む
                         '--------------------------------------------------------------------------
